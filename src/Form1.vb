@@ -57,7 +57,7 @@ Public Class Form1
     Dim SnapShotFile As String
     Public Declare Function SendMessage Lib "user32" Alias _
         "SendMessageA" (ByVal hwnd As Integer, ByVal wMsg As Integer, _
-        ByVal wParam As Integer, ByVal lParam As Object) As Integer
+        ByVal wParam As Integer, ByVal lParam As Integer) As Integer
     Public Declare Function capCreateCaptureWindowA Lib _
         "avicap32.dll" (ByVal lpszWindowName As String, ByVal _
         dwStyle As Integer, ByVal x As Integer, ByVal y As _
