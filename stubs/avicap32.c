@@ -2,9 +2,9 @@
  * Stand-in for the webcam and its Video for Windows driver: avicap32.dll and user32's
  * SendMessageA, as Form1 declares and calls them. It is not the Windows library. Built into
  * libavicap32.so and reached as libuser32.so too. The frames are the image files of the folder
- * named by PIXELDANCE_CAMERA, taken in name order; after the last, the last stays. A frame is
- * decoded by System.Drawing and put on the clipboard through Mono's embedding API, inside the
- * program's own process.
+ * named by PIXELDANCE_CAMERA, taken in name order from the first on each connect; after the
+ * last, the last stays. A frame is decoded by System.Drawing and put on the clipboard through
+ * Mono's embedding API, inside the program's own process.
  */
 #include <dirent.h>
 #include <stdio.h>
@@ -104,6 +104,7 @@ int SendMessageA(int window, int message, int wparam, int lparam)
 {
     switch (message) {
     case WM_CAP_DRIVER_CONNECT:
+        next_frame = 0;
         return find_frame(0) > 0;
     case WM_CAP_DRIVER_DISCONNECT:
         return 1;
