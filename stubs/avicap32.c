@@ -21,6 +21,14 @@
 static int next_frame;
 static char frame[4096];
 
+/* The camera's folder, or NULL when PIXELDANCE_CAMERA is unset or empty (no camera). */
+static const char *camera(void)
+{
+    const char *folder = getenv("PIXELDANCE_CAMERA");
+
+    return folder != NULL && *folder != '\0' ? folder : NULL;
+}
+
 static int not_hidden(const struct dirent *entry)
 {
     return entry->d_name[0] != '.';
@@ -34,11 +42,11 @@ static int by_name(const struct dirent **a, const struct dirent **b)
 /* Puts the path of frame number index (the last one past the end) into frame; returns the count. */
 static int find_frame(int index)
 {
-    const char *folder = getenv("PIXELDANCE_CAMERA");
+    const char *folder = camera();
     struct dirent **names;
     int count, i;
 
-    if (folder == NULL || *folder == '\0')
+    if (folder == NULL)
         return 0;
     count = scandir(folder, &names, not_hidden, by_name);
     if (count <= 0)
@@ -85,9 +93,7 @@ static int copy_frame(void)
 
 int capGetDriverDescriptionA(short driver, char *name, int name_length, char *version, int version_length)
 {
-    const char *folder = getenv("PIXELDANCE_CAMERA");
-
-    if (driver != 0 || folder == NULL || *folder == '\0')
+    if (driver != 0 || camera() == NULL)
         return 0;
     snprintf(name, name_length, "Stand-in camera");
     snprintf(version, version_length, "1.0");
