@@ -88,7 +88,7 @@ Public Class Form1
                 strVer, 100)
             If found Then
                 mnu_camera.DropDownItems.Add(strName.ToString)
-                found = False
+                X += 1
             Else
                 X += 1
             End If
@@ -218,8 +218,12 @@ Public Class Form1
                 Next
             Next
 
+            If Form3.PictureBox1.Image IsNot Nothing Then Form3.PictureBox1.Image.Dispose()
             Form3.PictureBox1.Image = bmap
             g.Dispose()
+            t.Dispose()
+            b2.Dispose()
+            b.Dispose()
         End If
     End Sub
 
@@ -260,6 +264,7 @@ Public Class Form1
                 End If
                 Dim g As Graphics = Graphics.FromImage(bmapcap)
                 g.DrawImage(bmap, 0, 0, dw, dh)
+                g.Dispose()
                 ' bmapcap is redrawn on every frame, so the picture box gets a clone rather than
                 ' the shared bitmap.
                 picCapture.Image = bmapcap.Clone
@@ -343,6 +348,7 @@ Public Class Form1
     Private Sub StartToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles StartToolStripMenuItem.Click
         If SendMessage(hHwnd, WM_CAP_DRIVER_CONNECT, iDevice, 0) = 0 Then
             MsgBox("Error in capture")
+            Exit Sub
         End If
         StartToolStripMenuItem.Enabled = False
         StopToolStripMenuItem.Enabled = True
@@ -396,11 +402,15 @@ Public Class Form1
 
         Dim g As Graphics = Graphics.FromImage(bmapcap)
         g.DrawImage(bmap, 0, 0, dw, dh)
+        g.Dispose()
+        bmap.Dispose()
         picCapture.Image = bmapcap.Clone
 
         bmap = Image.FromFile("C:/2.jpg")
         g = Graphics.FromImage(bmapcap)
         g.DrawImage(bmap, 0, 0, dw, dh)
+        g.Dispose()
+        bmap.Dispose()
         Picture2.Image = bmapcap.Clone
 
         PictureBox1.Image = Picture2.Image.Clone
