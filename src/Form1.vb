@@ -88,10 +88,8 @@ Public Class Form1
                 strVer, 100)
             If found Then
                 mnu_camera.DropDownItems.Add(strName.ToString)
-                X += 1
-            Else
-                X += 1
             End If
+            X += 1
         Loop While found
     End Sub
 
