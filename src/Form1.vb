@@ -87,7 +87,7 @@ Public Class Form1
             found = capGetDriverDescriptionA(X, strName, 100, _
                 strVer, 100)
             If found Then
-                mnu_camera.DropDownItems.Add(strName.ToString)
+                mnu_camera.DropDownItems.Add(strName)
             End If
             X += 1
         Loop While found
@@ -226,10 +226,10 @@ Public Class Form1
     End Sub
 
     Private Sub Grabsingleframe()
-        SendMessage(hHwnd, WM_CAP_GRAB_FRAME, 0, 0L)
+        SendMessage(hHwnd, WM_CAP_GRAB_FRAME, 0, 0)
 
         'put into the clipboard
-        SendMessage(hHwnd, WM_CAP_EDIT_COPY, 0, 0L)
+        SendMessage(hHwnd, WM_CAP_EDIT_COPY, 0, 0)
 
         data = Clipboard.GetDataObject()
         If data.GetDataPresent(GetType(System.Drawing.Bitmap)) Then
@@ -249,10 +249,10 @@ Public Class Form1
             ' which ends the loop.
             Application.DoEvents()
             'put frame into the clipboard
-            SendMessage(hHwnd, WM_CAP_GRAB_FRAME, 0, 0L)
+            SendMessage(hHwnd, WM_CAP_GRAB_FRAME, 0, 0)
 
             'put into the clipboard
-            SendMessage(hHwnd, WM_CAP_EDIT_COPY, 0, 0L)
+            SendMessage(hHwnd, WM_CAP_EDIT_COPY, 0, 0)
 
             data = Clipboard.GetDataObject()
             If data.GetDataPresent(GetType(System.Drawing.Bitmap)) Then
@@ -279,7 +279,7 @@ Public Class Form1
     Private Sub OpenPreviewWindow()
         hHwnd = capCreateCaptureWindowA(iDevice, 0, 0, 0, 0, 0, 0, 0)
         If SendMessage(hHwnd, WM_CAP_DRIVER_CONNECT, iDevice, 0) Then
-            SendMessage(hHwnd, WM_CAP_DRIVER_CONNECT, 0, 0L)
+            SendMessage(hHwnd, WM_CAP_DRIVER_CONNECT, 0, 0)
             Grabsingleframe()
             Restart = False
         Else
