@@ -147,7 +147,7 @@ Public Class Form1
                 ' Format24bppRgb keeps each pixel in memory as blue, green, red, so the byte at Y
                 ' + 2 is red. The three bytes are tested alike, so their order does not change the
                 ' result.
-                PixBytes3(Y + 2) = 255
+                PixBytes3(Y + 2) = BYTE_255
             Else
                 PixBytes3(Y) = 0
                 PixBytes3(Y + 1) = 0
@@ -172,7 +172,6 @@ Public Class Form1
             Dim bmap As New Bitmap(Form3.PictureBox1.Width, Form3.PictureBox1.Height, _
              System.Drawing.Imaging.PixelFormat.Format32bppArgb)
 
-            Dim t As New Pen(Color.Green, 4)
             Dim b2 As New SolidBrush(Color.Red)
             Dim b As New SolidBrush(Color.Gray)
             Dim g As Graphics = Graphics.FromImage(bmap)
@@ -195,8 +194,7 @@ Public Class Form1
             End If
 
             For j As Integer = 1 To dh
-                Dim i As Integer = 0
-                For i = 1 To dw
+                For i As Integer = 1 To dw
 
                     ' paint cell 
                     x1 = (Form3.PictureBox1.Width / dw) * (i - 1)
@@ -206,9 +204,7 @@ Public Class Form1
                     Dim numb As Integer = (j - 1) * (dw * 3) + (i - 1) * 3
                     ' A value of 255 here only ever comes from the "changed" branch above, which
                     ' is what turns the dot red.
-                    Dim pix3 As Integer = PixBytes3(numb + 2)
-
-                    If pix3 = 255 Then
+                    If PixBytes3(numb + 2) = BYTE_255 Then
                         g.FillEllipse(b2, x1, y1, wt, ht)
                     Else
                         g.FillEllipse(b, x1, y1, wt, ht)
@@ -219,7 +215,6 @@ Public Class Form1
             If Form3.PictureBox1.Image IsNot Nothing Then Form3.PictureBox1.Image.Dispose()
             Form3.PictureBox1.Image = bmap
             g.Dispose()
-            t.Dispose()
             b2.Dispose()
             b.Dispose()
         End If
