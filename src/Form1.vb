@@ -123,9 +123,9 @@ Public Class Form1
         ReDim PixBytes3(TotalBytes)
 
         ' copy all the pixel data to PixBytes 
-        Runtime.InteropServices.Marshal.Copy(BitmapData1.Scan0, PixBytes1, 0, TotalBytes)
-        Runtime.InteropServices.Marshal.Copy(BitmapData2.Scan0, PixBytes2, 0, TotalBytes)
-        Runtime.InteropServices.Marshal.Copy(BitmapData3.Scan0, PixBytes3, 0, TotalBytes)
+        Marshal.Copy(BitmapData1.Scan0, PixBytes1, 0, TotalBytes)
+        Marshal.Copy(BitmapData2.Scan0, PixBytes2, 0, TotalBytes)
+        Marshal.Copy(BitmapData3.Scan0, PixBytes3, 0, TotalBytes)
 
         pix = 0
 
@@ -159,7 +159,7 @@ Public Class Form1
         Next
 
         ' The bytes must be written back before UnlockBits, or the marks never reach BMP3.
-        Runtime.InteropServices.Marshal.Copy(PixBytes3, 0, BitmapData3.Scan0, TotalBytes)
+        Marshal.Copy(PixBytes3, 0, BitmapData3.Scan0, TotalBytes)
 
         BMP1.UnlockBits(BitmapData1)
         BMP2.UnlockBits(BitmapData2)
@@ -170,7 +170,7 @@ Public Class Form1
 
             ' code to compute number of position to display 
             Dim bmap As New Bitmap(Form3.PictureBox1.Width, Form3.PictureBox1.Height, _
-             System.Drawing.Imaging.PixelFormat.Format32bppArgb)
+             PixelFormat.Format32bppArgb)
 
             Dim b2 As New SolidBrush(Color.Red)
             Dim b As New SolidBrush(Color.Gray)
