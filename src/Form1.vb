@@ -330,7 +330,7 @@ Public Class Form1
         End If
     End Sub
 
-    Private Sub picCapture_SizeChanged1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles picCapture.SizeChanged
+    Private Sub picCapture_SizeChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles picCapture.SizeChanged
         Picture2.Width = picCapture.Width
         Picture2.Height = picCapture.Height
         Pictureout.Width = picCapture.Width
