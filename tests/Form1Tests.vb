@@ -1,5 +1,5 @@
 ''' <summary>
-''' One test a job of ../shared/JOBS.md, each through Form1 as the program's start opens it, with
+''' One test for each task of the program, each through Form1 as the program's start opens it, with
 ''' the stand-in camera of stubs/ reading frames that the test draws.
 ''' </summary>
 Public Class Form1Tests
